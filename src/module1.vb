@@ -10,7 +10,7 @@ Module Module1
 
         ' Extensions are split on semicolons with empty entries dropped. With no arguments, "jpg"
         ' is the only allowed type.
-        Dim extensions As String() = If(args.Length <> 0, args(0).Split(";"c, StringSplitOptions.RemoveEmptyEntries), {"jpg"})
+        Dim extensions As String() = If(args.Length <> 0, args(0).Split({";"c}, StringSplitOptions.RemoveEmptyEntries), {"jpg"})
         Dim url = If(args.Length > 1, args(1), String.Empty)
         Dim max = 1
 

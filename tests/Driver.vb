@@ -1,24 +1,98 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Runs the program as its start does, through Module1.Main, while a timer on the same thread hands
-''' every open window to answer; the timer ticks inside the modal loops of message boxes and file
+''' the window in front to answer; the timer ticks inside the modal loops of message boxes and file
 ''' dialogs too, so that they can be read and answered.
 ''' </summary>
 Module Driver
+    ' Mono's WindowsFormsSynchronizationContext sends every await back to the thread that made the
+    ' first one, so the runs share one thread, as they would in the program's own process.
+    Private ReadOnly runs As New Concurrent.BlockingCollection(Of Action)
+
+    Sub New()
+        Dim thread As New Threading.Thread(Sub()
+                                               For Each run In runs.GetConsumingEnumerable()
+                                                   run()
+                                               Next
+                                           End Sub) With {.IsBackground = True}
+        thread.SetApartmentState(Threading.ApartmentState.STA)
+        thread.Start()
+    End Sub
+
     Public Sub RunProgram(args As String(), answer As Action(Of Form))
-        Dim ticks = 0
-        ' As when the program runs alone, the form's awaits come back to this thread.
-        Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
-        Using timer As New Timer With {.Interval = 100}
-            AddHandler timer.Tick, Sub()
-                                       ticks += 1
-                                       For Each window In Application.OpenForms.Cast(Of Form)().ToList()
-                                           ' After 60 s nothing is answered any more: every window is closed.
-                                           If ticks > 600 Then window.Close() Else answer(window)
-                                       Next
-                                   End Sub
-            timer.Start()
-            GetType(UploadForm).Assembly.EntryPoint.Invoke(Nothing, {args})
+        Dim failure As Exception = Nothing
+        Using done As New Threading.ManualResetEventSlim()
+            runs.Add(Sub()
+                         Dim ticks = 0
+                         Try
+                             Using timer As New Timer With {.Interval = 100}
+                                 AddHandler timer.Tick, Sub()
+                                                            ticks += 1
+                                                            Dim window = Application.OpenForms.Cast(Of Form)().LastOrDefault()
+                                                            If window Is Nothing Then Return
+                                                            ' After 30 s nothing is answered any more: every window is closed.
+                                                            If ticks > 300 Then window.Close() Else answer(window)
+                                                        End Sub
+                                 timer.Start()
+                                 GetType(UploadForm).Assembly.EntryPoint.Invoke(Nothing, {args})
+                             End Using
+                         Catch ex As Exception
+                             failure = ex
+                         End Try
+                         done.Set()
+                     End Sub)
+            done.Wait()
         End Using
+        If failure IsNot Nothing Then Throw failure
+    End Sub
+
+    ''' <summary>What the program showed while it was used.</summary>
+    Public Class Seen
+        Public Filter As String
+        Public Listed As String()
+        Public ReadOnly Boxes As New List(Of String)
+        Public Bars As Integer()
+        Public StayedOpen As Boolean
+    End Class
+
+    ''' <summary>
+    ''' Starts the program with args and uses it as a person would: presses the select button and
+    ''' picks files in the file dialog; then, with boxes left out, closes the window, or else presses
+    ''' upload, reads and closes each message box, and closes the window if it is still open after
+    ''' that many boxes or more.
+    ''' </summary>
+    Public Function Use(args As String(), files As String(), Optional boxes As Integer = -1) As Seen
+        Dim seen As New Seen
+        Dim selected = False
+        RunProgram(args, Sub(window)
+                             Dim dialog = FileDialogOf(window)
+                             If dialog IsNot Nothing Then
+                                 seen.Filter = dialog.Filter
+                                 Pick(window, files)
+                             ElseIf window.GetType().Name = "MessageBoxForm" Then
+                                 seen.Boxes.Add(window.Text & ": " & MessageOf(window))
+                                 seen.Bars = window.Owner.Controls("progressPanel").Controls.Cast(Of ProgressBar)().Select(Function(bar) bar.Value).ToArray()
+                                 window.Close()
+                             ElseIf Not selected Then
+                                 selected = True
+                                 Press(window.Controls("selectButton"))
+                             ElseIf Not window.Controls("uploadButton").Visible Then
+                                 ' The pick is not done yet.
+                             ElseIf seen.Listed Is Nothing Then
+                                 seen.Listed = CType(window.Controls("fileListBox"), ListBox).Items.Cast(Of String)().ToArray()
+                                 If boxes < 0 Then window.Close() Else Press(window.Controls("uploadButton"))
+                             ElseIf seen.Boxes.Count >= boxes Then
+                                 seen.StayedOpen = True
+                                 window.Close()
+                             End If
+                         End Sub)
+        Return seen
+    End Function
+
+    ''' <summary>Clicks a button once the tick is over, so that the dialog it opens gets ticks of its own.</summary>
+    Private Sub Press(button As Button)
+        button.BeginInvoke(New Action(AddressOf button.PerformClick))
     End Sub
 
     ''' <summary>The message of a message box; its title is its Text.</summary>
@@ -26,20 +100,16 @@ Module Driver
         Return box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)
     End Function
 
-    Public Function IsMessageBox(window As Form) As Boolean
-        Return window.GetType().Name = "MessageBoxForm"
-    End Function
-
     ''' <summary>The OpenFileDialog that a file dialog's window shows, or Nothing for another window.</summary>
-    Public Function FileDialogOf(window As Form) As OpenFileDialog
+    Private Function FileDialogOf(window As Form) As OpenFileDialog
         Dim owner = window.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance)
         Return If(owner Is Nothing, Nothing, TryCast(owner.GetValue(window), OpenFileDialog))
     End Function
 
     ''' <summary>Answers a file dialog's window: names the files in its "File name:" box and presses Open.</summary>
-    Public Sub Pick(dialogWindow As Form, files As IEnumerable(Of String))
+    Private Sub Pick(dialogWindow As Form, files As IEnumerable(Of String))
         Dim all = AllControls(dialogWindow).ToList()
-        all.OfType(Of ComboBox)().First(Function(box) box.DropDownStyle = ComboBoxStyle.DropDown).Text = String.Join(" ", files.Select(Function(f) """" & f & """"))
+        all.OfType(Of ComboBox)().First(Function(box) box.DropDownStyle = ComboBoxStyle.DropDown).Text = String.Join(" ", files.Select(Function(file) """" & file & """"))
         all.OfType(Of Button)().First(Function(button) button.Text = "Open").PerformClick()
     End Sub
 

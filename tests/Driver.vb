@@ -42,7 +42,7 @@ Module Driver
                          End Try
                          done.Set()
                      End Sub)
-            done.Wait()
+            If Not done.Wait(TimeSpan.FromMinutes(2)) Then Throw New TimeoutException("The program's thread hangs.")
         End Using
         If failure IsNot Nothing Then Throw failure
     End Sub
@@ -66,10 +66,10 @@ Module Driver
         Dim seen As New Seen
         Dim selected = False
         RunProgram(args, Sub(window)
-                             Dim dialog = FileDialogOf(window)
+                             Dim dialog = TryCast(FieldOf(window, "owner"), OpenFileDialog)
                              If dialog IsNot Nothing Then
                                  seen.Filter = dialog.Filter
-                                 Pick(window, files)
+                                 Pick(dialog, files)
                              ElseIf window.GetType().Name = "MessageBoxForm" Then
                                  seen.Boxes.Add(window.Text & ": " & MessageOf(window))
                                  seen.Bars = window.Owner.Controls("progressPanel").Controls.Cast(Of ProgressBar)().Select(Function(bar) bar.Value).ToArray()
@@ -95,30 +95,30 @@ Module Driver
         button.BeginInvoke(New Action(AddressOf button.PerformClick))
     End Sub
 
-    ''' <summary>The message of a message box; its title is its Text.</summary>
+    ''' <summary>The message of a message box (its title is its Text), or Nothing for another window.</summary>
     Public Function MessageOf(box As Form) As String
-        Return box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)
+        Return FieldOf(box, "msgbox_text")
     End Function
 
-    ''' <summary>The OpenFileDialog that a file dialog's window shows, or Nothing for another window.</summary>
-    Private Function FileDialogOf(window As Form) As OpenFileDialog
-        Dim owner = window.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance)
-        Return If(owner Is Nothing, Nothing, TryCast(owner.GetValue(window), OpenFileDialog))
-    End Function
-
-    ''' <summary>Answers a file dialog's window: names the files in its "File name:" box and presses Open.</summary>
-    Private Sub Pick(dialogWindow As Form, files As IEnumerable(Of String))
-        Dim all = AllControls(dialogWindow).ToList()
-        all.OfType(Of ComboBox)().First(Function(box) box.DropDownStyle = ComboBoxStyle.DropDown).Text = String.Join(" ", files.Select(Function(file) """" & file & """"))
-        all.OfType(Of Button)().First(Function(button) button.Text = "Open").PerformClick()
+    ''' <summary>
+    ''' Answers a file dialog: names the files in its "File name:" box and presses Open. Mono's dialog
+    ''' deadlocks when Open is pressed while its thumbnail thread holds its lock and waits for this
+    ''' thread, so Open is pressed holding that lock, and not at all while the thread has it.
+    ''' </summary>
+    Private Sub Pick(dialog As OpenFileDialog, files As IEnumerable(Of String))
+        Dim thumbnails = FieldOf(FieldOf(dialog, "mwfFileView", GetType(FileDialog)), "thumbCreator")
+        Dim lock = If(thumbnails Is Nothing, New Object(), FieldOf(thumbnails, "lockobject"))
+        If Not Threading.Monitor.TryEnter(lock) Then Return
+        Try
+            CType(FieldOf(dialog, "fileNameComboBox", GetType(FileDialog)), ComboBox).Text = String.Join(" ", files.Select(Function(file) """" & file & """"))
+            CType(FieldOf(dialog, "openSaveButton", GetType(FileDialog)), Button).PerformClick()
+        Finally
+            Threading.Monitor.Exit(lock)
+        End Try
     End Sub
 
-    Private Iterator Function AllControls(parent As Control) As IEnumerable(Of Control)
-        For Each child As Control In parent.Controls
-            Yield child
-            For Each grandChild In AllControls(child)
-                Yield grandChild
-            Next
-        Next
+    ''' <summary>A private field of one of Mono's Windows Forms objects, declared by its type or by declaringType; Nothing where there is none.</summary>
+    Private Function FieldOf(target As Object, name As String, Optional declaringType As Type = Nothing) As Object
+        Return If(declaringType, target.GetType()).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(target)
     End Function
 End Module

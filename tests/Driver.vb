@@ -11,11 +11,12 @@ Module Driver
     Private ReadOnly runs As New Concurrent.BlockingCollection(Of Action)
 
     Sub New()
-        Dim thread As New Threading.Thread(Sub()
-                                               For Each run In runs.GetConsumingEnumerable()
-                                                   run()
-                                               Next
-                                           End Sub) With {.IsBackground = True}
+        Dim thread As New Threading.Thread(
+            Sub()
+                For Each run In runs.GetConsumingEnumerable()
+                    run()
+                Next
+            End Sub) With {.IsBackground = True}
         thread.SetApartmentState(Threading.ApartmentState.STA)
         thread.Start()
     End Sub
@@ -23,25 +24,27 @@ Module Driver
     Public Sub RunProgram(args As String(), answer As Action(Of Form))
         Dim failure As Exception = Nothing
         Using done As New Threading.ManualResetEventSlim()
-            runs.Add(Sub()
-                         Dim ticks = 0
-                         Try
-                             Using timer As New Timer With {.Interval = 100}
-                                 AddHandler timer.Tick, Sub()
-                                                            ticks += 1
-                                                            Dim window = Application.OpenForms.Cast(Of Form)().LastOrDefault()
-                                                            If window Is Nothing Then Return
-                                                            ' After 30 s nothing is answered any more: every window is closed.
-                                                            If ticks > 300 Then window.Close() Else answer(window)
-                                                        End Sub
-                                 timer.Start()
-                                 GetType(UploadForm).Assembly.EntryPoint.Invoke(Nothing, {args})
-                             End Using
-                         Catch ex As Exception
-                             failure = ex
-                         End Try
-                         done.Set()
-                     End Sub)
+            runs.Add(
+                Sub()
+                    Dim ticks = 0
+                    Try
+                        Using timer As New Timer With {.Interval = 100}
+                            AddHandler timer.Tick,
+                                Sub()
+                                    ticks += 1
+                                    Dim window = Application.OpenForms.Cast(Of Form)().LastOrDefault()
+                                    If window Is Nothing Then Return
+                                    ' After 30 s nothing is answered any more: every window is closed.
+                                    If ticks > 300 Then window.Close() Else answer(window)
+                                End Sub
+                            timer.Start()
+                            GetType(UploadForm).Assembly.EntryPoint.Invoke(Nothing, {args})
+                        End Using
+                    Catch ex As Exception
+                        failure = ex
+                    End Try
+                    done.Set()
+                End Sub)
             If Not done.Wait(TimeSpan.FromMinutes(2)) Then Throw New TimeoutException("The program's thread hangs.")
         End Using
         If failure IsNot Nothing Then Throw failure
@@ -65,28 +68,29 @@ Module Driver
     Public Function Use(args As String(), files As String(), Optional boxes As Integer = -1) As Seen
         Dim seen As New Seen
         Dim selected = False
-        RunProgram(args, Sub(window)
-                             Dim dialog = TryCast(FieldOf(window, "owner"), OpenFileDialog)
-                             If dialog IsNot Nothing Then
-                                 seen.Filter = dialog.Filter
-                                 Pick(dialog, files)
-                             ElseIf window.GetType().Name = "MessageBoxForm" Then
-                                 seen.Boxes.Add(window.Text & ": " & MessageOf(window))
-                                 seen.Bars = window.Owner.Controls("progressPanel").Controls.Cast(Of ProgressBar)().Select(Function(bar) bar.Value).ToArray()
-                                 window.Close()
-                             ElseIf Not selected Then
-                                 selected = True
-                                 Press(window.Controls("selectButton"))
-                             ElseIf Not window.Controls("uploadButton").Visible Then
-                                 ' The pick is not done yet.
-                             ElseIf seen.Listed Is Nothing Then
-                                 seen.Listed = CType(window.Controls("fileListBox"), ListBox).Items.Cast(Of String)().ToArray()
-                                 If boxes < 0 Then window.Close() Else Press(window.Controls("uploadButton"))
-                             ElseIf seen.Boxes.Count >= boxes Then
-                                 seen.StayedOpen = True
-                                 window.Close()
-                             End If
-                         End Sub)
+        RunProgram(args,
+            Sub(window)
+                Dim dialog = TryCast(FieldOf(window, "owner"), OpenFileDialog)
+                If dialog IsNot Nothing Then
+                    seen.Filter = dialog.Filter
+                    Pick(dialog, files)
+                ElseIf window.GetType().Name = "MessageBoxForm" Then
+                    seen.Boxes.Add(window.Text & ": " & MessageOf(window))
+                    seen.Bars = window.Owner.Controls("progressPanel").Controls.Cast(Of ProgressBar)().Select(Function(bar) bar.Value).ToArray()
+                    window.Close()
+                ElseIf Not selected Then
+                    selected = True
+                    Press(window.Controls("selectButton"))
+                ElseIf Not window.Controls("uploadButton").Visible Then
+                    ' The pick is not done yet.
+                ElseIf seen.Listed Is Nothing Then
+                    seen.Listed = CType(window.Controls("fileListBox"), ListBox).Items.Cast(Of String)().ToArray()
+                    If boxes < 0 Then window.Close() Else Press(window.Controls("uploadButton"))
+                ElseIf seen.Boxes.Count >= boxes Then
+                    seen.StayedOpen = True
+                    window.Close()
+                End If
+            End Sub)
         Return seen
     End Function
 

@@ -7,11 +7,12 @@ Public Class UploadTests
 
     ''' <summary>Files of 10000, 20000, … bytes, each with other bytes.</summary>
     Private Function MakeFiles(ParamArray names As String()) As String()
-        Return names.Select(Function(name, index)
-                                Dim file = Path.Combine(folder, name)
-                                IO.File.WriteAllBytes(file, Enumerable.Range(0, 10000 * (index + 1)).Select(Function(i) CByte((i * 7 + index) Mod 256)).ToArray())
-                                Return file
-                            End Function).ToArray()
+        Return names.Select(
+            Function(name, index)
+                Dim file = Path.Combine(folder, name)
+                IO.File.WriteAllBytes(file, Enumerable.Range(0, 10000 * (index + 1)).Select(Function(i) CByte((i * 7 + index) Mod 256)).ToArray())
+                Return file
+            End Function).ToArray()
     End Function
 
     ''' <summary>Starts a server on 127.0.0.1 that refuses the file named refused with 403 and keeps the others; returns its URL.</summary>
@@ -22,22 +23,23 @@ Public Class UploadTests
         probe.Stop()
         listener.Prefixes.Add(url)
         listener.Start()
-        Task.Run(Async Function()
-                     While listener.IsListening
-                         Dim context = Await listener.GetContextAsync()
-                         Try
-                             Dim upload = Await UploadServer.ReadFileAsync(context.Request)
-                             If upload.Key = refused Then
-                                 context.Response.StatusCode = 403
-                             Else
-                                 received(upload.Key) = upload.Value
-                             End If
-                         Catch
-                             context.Response.StatusCode = 400
-                         End Try
-                         context.Response.Close()
-                     End While
-                 End Function)
+        Task.Run(
+            Async Function()
+                While listener.IsListening
+                    Dim context = Await listener.GetContextAsync()
+                    Try
+                        Dim upload = Await UploadServer.ReadFileAsync(context.Request)
+                        If upload.Key = refused Then
+                            context.Response.StatusCode = 403
+                        Else
+                            received(upload.Key) = upload.Value
+                        End If
+                    Catch
+                        context.Response.StatusCode = 400
+                    End Try
+                    context.Response.Close()
+                End While
+            End Function)
         Return url
     End Function
 
